@@ -5,9 +5,9 @@ Imports SmartGen
 
 Public Class Frm_UpDate
 
-    Dim httpURL_XML As String = "http://www.vendor.example/data/download/HEM4100.xml"
-    Dim httpURL_Exe As String = "http://www.vendor.example/data/download/HEM4100"
-    Dim httpIP_Ping As String = "203.0.113.10"
+    Dim httpURL_XML As String = Common.Setting("httpURL_XML")
+    Dim httpURL_Exe As String = Common.Setting("httpURL_Exe")
+    Dim httpIP_Ping As String = Common.Setting("httpIP_Ping")
 
     Dim xmlDoc As New XmlDocument()
     Dim currentNode As XmlNode
@@ -101,6 +101,7 @@ Public Class Frm_UpDate
         Else
             SmartGen.Common.StartUpdate = True
         End If
+        Common.SaveSetting("StartUpdate", SmartGen.Common.StartUpdate)
 
     End Sub
 
