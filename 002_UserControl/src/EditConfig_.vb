@@ -25,7 +25,11 @@ Public Class EditConfig_
         Set(ByVal Value As String)
             _cUnit = Value
             Label2.Text = _cUnit
-            Label3.Text = Me.NumericUpDown1.Value & _cUnit
+            If _cViewStyle = 0 Then
+                Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
+            Else
+                Label3.Text = DisTime(Convert.ToUInt32(NumericUpDown1.Value))
+            End If
         End Set
     End Property
 
@@ -199,10 +203,10 @@ Public Class EditConfig_
                 _ntScale = 1
             Else
                 _ntScale = Value
-                ' Only the spinner maximum is rescaled here, so set CNTScale before CTrackMin as
-                ' well as CTrackMax.
-                CNumMax = _trackMax / _ntScale
             End If
+            ' Only the spinner maximum is rescaled here, so set CNTScale before CTrackMin as
+            ' well as CTrackMax.
+            CNumMax = _trackMax / _ntScale
         End Set
     End Property
 
