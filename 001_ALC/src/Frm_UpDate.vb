@@ -227,6 +227,8 @@ Public Class Frm_UpDate
                 Catch ex As Exception
                     ReadInformation = ReturnInfo.文件格式错误
                     Exit Function
+                Finally
+                    wr.Close()
                 End Try
 
                 Try
@@ -251,6 +253,7 @@ Public Class Frm_UpDate
         Catch ex As WebException
             Select Case ex.Status
                 Case WebExceptionStatus.ProtocolError
+                    ex.Response.Close()
                     ReadInformation = ReturnInfo.软件还未上传
                     Exit Function
                 Case WebExceptionStatus.Timeout
@@ -306,7 +309,7 @@ Public Class Frm_UpDate
                 End If
             Next
         End If
-        TreeView1.Nodes.Item(0).ExpandAll()
+        If TreeView1.Nodes.Count > 0 Then TreeView1.Nodes.Item(0).ExpandAll()
     End Sub
 
     Private Sub RecTreeNode(ByVal TNode As TreeNode, ByVal XN As XmlNode)
