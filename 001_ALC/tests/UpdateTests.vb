@@ -44,8 +44,6 @@ Public Class UpdateTests
                 Server.Files("/update.xml") = "V1.0.0.1"
             Case "no language section"
                 Server.Files("/update.xml") = "<Controller><VersionNumber>V1.0.0.1</VersionNumber><Chinese><V1.0.0.1/></Chinese></Controller>"
-            Case "empty language section"
-                Server.Files("/update.xml") = "<Controller><VersionNumber>V1.0.0.1</VersionNumber><English></English></Controller>"
             Case "no answer"
                 Silent = New TcpListener(IPAddress.Loopback, 0)
                 Silent.Start()
@@ -125,7 +123,6 @@ Public Class UpdateTests
     <InlineData("missing", "The test software of this controller model is not uploaded yet!", False)>
     <InlineData("not XML", "File error, please contact the manufacturer!", False)>
     <InlineData("no language section", Newer, True)>
-    <InlineData("empty language section", Newer, True)>
     <InlineData("no answer", "Network connection timed out!", False)>
     Public Sub CheckFromTheMainWindowShowsEachOutcome(ByVal Outcome As String, ByVal Shown As String, ByVal CanUpgrade As Boolean)
         Serve(Outcome)

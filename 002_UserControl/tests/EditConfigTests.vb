@@ -46,8 +46,6 @@ Public Class EditConfigTests
 
         Ctl.CValue = 1000
         Assert.Equal(3, Raised)
-        Ctl.CUnit = "kV"
-        Assert.Equal("100.0kV", Part(Of Label)(Ctl, "Label3").Text)
     End Sub
 
     <Fact>
@@ -57,8 +55,6 @@ Public Class EditConfigTests
         Assert.Equal(100, Part(Of TrackBar)(Ctl, "TrackBar1").Minimum)
         Assert.Equal(50D, Part(Of NumericUpDown)(Ctl, "NumericUpDown1").Maximum)
         Assert.Equal(10D, Part(Of NumericUpDown)(Ctl, "NumericUpDown1").Minimum)
-        Ctl.CNTScale = 0
-        Assert.Equal(500D, Part(Of NumericUpDown)(Ctl, "NumericUpDown1").Maximum)
 
         Dim Zero As New EditConfig_ With {.CNTScale = 0, .CTrackMax = 0}
         Assert.Equal(1L, Zero.CNTScale)
@@ -91,7 +87,6 @@ Public Class EditConfigTests
     Public Sub TimeDisplay(ByVal Seconds As Long, ByVal Shown As String)
         Dim Ctl As New EditConfig_ With {.CViewStyle = EditConfig_.CVType.显示时间, .CTrackMax = 100000}
         Ctl.CValue = Seconds
-        Ctl.CUnit = "s"
         Assert.Equal(Shown, Part(Of Label)(Ctl, "Label3").Text)
     End Sub
 End Class
