@@ -106,7 +106,7 @@ Public Class Frm_UpDate
     End Sub
 
     Private Sub CheckForUpdate()
-        Dim Ver As String = Application.ProductVersion.ToString
+        Dim Ver As String = Application.ProductVersion
 
 
         If Click_OnLineUpdate = False Then
@@ -115,7 +115,7 @@ Public Class Frm_UpDate
                 Me.Close()
             Else
                 Net_Info = ReadInformation()
-                If CInt(Net_Info) <> 0 Then
+                If Net_Info <> ReturnInfo.OK Then
                     FrmMain.Show()
                     Me.Close()
                 Else
@@ -204,7 +204,6 @@ Public Class Frm_UpDate
 
     Public Function ReadInformation() As ReturnInfo
         Me.TreeView1.Nodes.Clear()
-        Dim MyWebClient As New WebClient()
         Try
             If My.Computer.Network.IsAvailable Then
                 If My.Computer.Network.Ping(httpIP_Ping, 1000) = False Then
@@ -266,8 +265,6 @@ Public Class Frm_UpDate
         Catch ex As Exception
             ReadInformation = ReturnInfo.网络连接失败
             Exit Function
-        Finally
-            MyWebClient.Dispose()
         End Try
 
     End Function
@@ -345,8 +342,8 @@ Public Class Frm_UpDate
             Return 3 '版本号不符合条件
         End If
 
-        Dim VerA As String() = Ver1.Split(CType(".", Char))
-        Dim VerB As String() = Ver2.Split(CType(".", Char))
+        Dim VerA As String() = Ver1.Split("."c)
+        Dim VerB As String() = Ver2.Split("."c)
         Dim i As Byte
         For i = 0 To VerA.Length - 1
             If Val(VerA(i)) < Val(VerB(i)) Then '测试本地的版本号比较小
