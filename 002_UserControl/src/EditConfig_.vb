@@ -25,7 +25,7 @@ Public Class EditConfig_
         Set(ByVal Value As String)
             _cUnit = Value
             Label2.Text = _cUnit
-            If _cViewStyle = 0 Then
+            If _cViewStyle = CVType.正常显示 Then
                 Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
             Else
                 Label3.Text = DisTime(Convert.ToUInt32(NumericUpDown1.Value))
@@ -55,8 +55,8 @@ Public Class EditConfig_
             Return _cViewStyle
         End Get
         Set(ByVal value As CVType)
-            ' Any value other than 0 or 1 falls back to number display.
-            If value <> 0 And value <> 1 Then
+            ' Any other value falls back to number display.
+            If value <> CVType.正常显示 And value <> CVType.显示时间 Then
                 _cViewStyle = CVType.正常显示
             Else
                 _cViewStyle = value
@@ -137,7 +137,7 @@ Public Class EditConfig_
             ' CByte rounds and throws outside 0 to 255, and DecimalPlaces throws above 99. For
             ' example, 2 places builds the format "0.00".
             _numPoint = CByte(Value)
-            NumericUpDown1.DecimalPlaces = CInt(_numPoint)
+            NumericUpDown1.DecimalPlaces = _numPoint
             If _numPoint > 0 Then
                 Dim i As Byte
                 _strFomat = ""
@@ -167,7 +167,7 @@ Public Class EditConfig_
             TrackBar1.Maximum = CInt(_trackMax)
             ' Spinner maximum follows the slider, e.g. slider maximum 1000 with scale 10 gives a
             ' spinner maximum of 100.
-            Me.CNumMax = _trackMax / CDbl(_ntScale)
+            Me.CNumMax = _trackMax / _ntScale
         End Set
     End Property
 
@@ -186,7 +186,7 @@ Public Class EditConfig_
                 TrackBar1.Value = CInt(_trackMin)
             End If
             TrackBar1.Minimum = CInt(_trackMin)
-            Me.CNumMin = _trackMin / CDbl(_ntScale)
+            Me.CNumMin = _trackMin / _ntScale
         End Set
     End Property
 
@@ -229,7 +229,7 @@ Public Class EditConfig_
                 Value = TrackBar1.Minimum
             End If
             NumericUpDown1.Value = (TrackBar1.Value / _ntScale)
-            If _cViewStyle = 0 Then
+            If _cViewStyle = CVType.正常显示 Then
                 Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
             Else
                 ' Convert.ToUInt32 rounds to the nearest whole second and throws OverflowException
@@ -334,8 +334,7 @@ Public Class EditConfig_
 
         ' 在 InitializeComponent() 调用之后添加任何初始化。
         Me.SuspendLayout()
-        Dim font1 As System.Drawing.Font = New System.Drawing.Font("宋体", CSng("9"), System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
-        Me.Font = font1
+        Me.Font = New System.Drawing.Font("宋体", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point)
 
 
         Label1.Text = _cName
@@ -345,7 +344,7 @@ Public Class EditConfig_
         NumericUpDown1.Maximum = CDec(_numMax)
         NumericUpDown1.Minimum = CDec(_numMin)
         NumericUpDown1.Increment = CDec(_numIncrement)
-        NumericUpDown1.DecimalPlaces = CInt(_numPoint)
+        NumericUpDown1.DecimalPlaces = _numPoint
         ' Maximum is set before Minimum.
         TrackBar1.Maximum = CInt(_trackMax)
         TrackBar1.Minimum = CInt(_trackMin)
@@ -369,7 +368,7 @@ Public Class EditConfig_
             Exit Sub
         End If
         Try
-            If _cViewStyle = 0 Then
+            If _cViewStyle = CVType.正常显示 Then
                 Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
             Else
                 Label3.Text = DisTime(Convert.ToUInt32(NumericUpDown1.Value))
@@ -394,7 +393,7 @@ Public Class EditConfig_
         End If
         Try
             ' Keeps CValue in step when the user drags the slider.
-            _trackValue = CLng(TrackBar1.Value)
+            _trackValue = TrackBar1.Value
             ' Dividing by the scale maps the slider back to spinner units. A result outside the
             ' spinner range throws and is shown by the handler below.
             NumericUpDown1.Value = (TrackBar1.Value / _ntScale)
