@@ -26,7 +26,7 @@ Public Class EditConfig_
             _cUnit = Value
             Label2.Text = _cUnit
             If _cViewStyle = CVType.正常显示 Then
-                Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
+                Label3.Text = Format(NumericUpDown1.Value, _strFormat) & _cUnit
             Else
                 Label3.Text = DisTime(Convert.ToUInt32(NumericUpDown1.Value))
             End If
@@ -140,13 +140,13 @@ Public Class EditConfig_
             NumericUpDown1.DecimalPlaces = _numPoint
             If _numPoint > 0 Then
                 Dim i As Byte
-                _strFomat = ""
+                _strFormat = ""
                 For i = 1 To _numPoint
-                    _strFomat = Trim(_strFomat + "0")
+                    _strFormat = Trim(_strFormat + "0")
                 Next
-                _strFomat = "0." + _strFomat
+                _strFormat = "0." + _strFormat
             Else
-                _strFomat = "0"
+                _strFormat = "0"
             End If
         End Set
     End Property
@@ -230,7 +230,7 @@ Public Class EditConfig_
             End If
             NumericUpDown1.Value = (TrackBar1.Value / _ntScale)
             If _cViewStyle = CVType.正常显示 Then
-                Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
+                Label3.Text = Format(NumericUpDown1.Value, _strFormat) & _cUnit
             Else
                 ' Convert.ToUInt32 rounds to the nearest whole second and throws OverflowException
                 ' for a negative value.
@@ -303,7 +303,7 @@ Public Class EditConfig_
     Private _numMin As Double = 0
     Private _numIncrement As Double = 1
     Private _numPoint As Byte = 0
-    Private _strFomat As String = "0"
+    Private _strFormat As String = "0"
     Private _trackMax As Double = 1000
     Private _trackMin As Double = 0
     Private _trackValue As Long = 0
@@ -369,7 +369,7 @@ Public Class EditConfig_
         End If
         Try
             If _cViewStyle = CVType.正常显示 Then
-                Label3.Text = Format(NumericUpDown1.Value, _strFomat) & _cUnit
+                Label3.Text = Format(NumericUpDown1.Value, _strFormat) & _cUnit
             Else
                 Label3.Text = DisTime(Convert.ToUInt32(NumericUpDown1.Value))
             End If
